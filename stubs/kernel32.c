@@ -1,11 +1,14 @@
 /* Stand-in for the Windows kernel32.dll functions that these programs call, built into
-   libkernel32.so for Linux: INI files read and written for real. */
+   libkernel32.so for Linux: INI files read and written for real, and process handles over /proc. */
 #define _GNU_SOURCE
 #include <ctype.h>
+#include <fcntl.h>
+#include <stdint.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
 #include <strings.h>
+#include <unistd.h>
 
 static char *trim(char *s)
 {
@@ -85,4 +88,29 @@ int WritePrivateProfileStringA(const char *app, const char *key, const char *val
     ok = out && !fclose(out) && ok;
     free(text);
     return ok;
+}
+
+/* A handle is the descriptor of the process's /proc folder, plus one so that none is 0. */
+void *OpenProcess(unsigned access, int inherit, int pid)
+{
+    char path[32];
+    int fd;
+    snprintf(path, sizeof path, "/proc/%d", pid);
+    fd = open(path, O_RDONLY | O_DIRECTORY);
+    return fd < 0 ? NULL : (void *)(intptr_t)(fd + 1);
+}
+
+int CloseHandle(void *handle)
+{
+    return close((int)(intptr_t)handle - 1) == 0;
+}
+
+/* Fails when the path and its null don't fit in *size characters; else *size is set to its length. */
+int QueryFullProcessImageNameA(void *handle, unsigned flags, char *name, unsigned *size)
+{
+    ssize_t n = readlinkat((int)(intptr_t)handle - 1, "exe", name, *size);
+    if (n < 0 || (size_t)n >= *size) return 0;
+    name[n] = 0;
+    *size = n;
+    return 1;
 }
