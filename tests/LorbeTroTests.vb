@@ -73,7 +73,7 @@ Public Class LorbeTroTests
     End Function
 
     Private Shared Function Run(program As String, arguments As String) As String
-        Dim info As New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim info As New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .StandardOutputEncoding = System.Text.Encoding.UTF8}
         Using started = Process.Start(info)
             Dim output = started.StandardOutput.ReadToEnd()
             started.WaitForExit()
