@@ -54,10 +54,32 @@ Public Class PFTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub KillPassesOverAProcessItMayNotEndAndEndsTheRest()
+        ' Run as the user nobody, the example may not end the test's own copy, which it finds first and
+        ' names by its full path.
+        Dim guarded = StartCopyOfSleep("pfkillguarded")
+        Dim target = StartCopyOfSleep("pfkilltarget", AsNobody)
+        For Each name In {"Example.exe", "QuickUninstall.dll"}
+            System.IO.File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name), Path.Combine(Folder, name))
+        Next
+        Try
+            Process.Start("setpriv", AsNobody & "mono " & Path.Combine(Folder, "Example.exe") & " kill *pfkill*").WaitForExit(30000)
+            Assert.True(target.WaitForExit(5000))
+            Assert.False(guarded.HasExited)
+        Finally
+            If Not target.HasExited Then target.Kill()
+            guarded.Kill()
+        End Try
+    End Sub
+
+    Private Const AsNobody As String = "--reuid=65534 --regid=65534 --clear-groups "
+
     ' A copy of /bin/sleep under a name of the test's own, so that no pattern reaches another process.
-    Private Function StartCopyOfSleep(name As String) As Process
+    Private Function StartCopyOfSleep(name As String, Optional setprivOptions As String = Nothing) As Process
         Dim program = Path.Combine(Folder, name)
         System.IO.File.Copy("/bin/sleep", program)
+        If setprivOptions IsNot Nothing Then Return Process.Start("setpriv", setprivOptions & program & " 60")
         Return Process.Start(program, "60")
     End Function
 End Class

@@ -54,9 +54,14 @@ ByVal FileName As String) As Long
         Dim _processCollection As Process() = Process.GetProcesses()
         For Each _process As Process In _processCollection
             ' Like takes wildcard patterns such as "note*"; ProcessName has no ".exe" ending.
-            If _process.ProcessName Like procName Then
-                _process.Kill()
-            End If
+            ' A process that has exited or may not be ended is passed over, so the rest are still ended.
+            Try
+                If _process.ProcessName Like procName Then
+                    _process.Kill()
+                End If
+            Catch ex As InvalidOperationException
+            Catch ex As ComponentModel.Win32Exception
+            End Try
         Next _process
     End Sub
 
