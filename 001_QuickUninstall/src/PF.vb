@@ -22,21 +22,21 @@ Module PF
 
     Public Function GetINI( _
         ByVal Section As String, _
-        ByVal AppName As String, _
+        ByVal KeyName As String, _
         ByVal lpDefault As String, _
         ByVal FileName As String) As String
         Dim Res As String
         ' The API counts the ending null in nSize, so values longer than 999 characters are cut.
         Res = LSet(Res, 1000)
-        GetPrivateProfileString(Section, AppName, lpDefault, Res, Len(Res), FileName)
+        GetPrivateProfileString(Section, KeyName, lpDefault, Res, Len(Res), FileName)
         ' The API ends the value with a null character; the rest is padding.
         GetINI = Left(Res, InStr(Res, Chr(0)) - 1)
     End Function
     Public Function WriteINI(ByVal Section As String, _
-ByVal AppName As String, ByVal lpDefault As String, _
+ByVal KeyName As String, ByVal Value As String, _
 ByVal FileName As String) As Long
         WriteINI = WritePrivateProfileString( _
-                        Section, AppName, lpDefault, FileName)
+                        Section, KeyName, Value, FileName)
     End Function
     Public Sub Sleep(Interval)
         Dim Start, Elapsed As Long
