@@ -11,12 +11,6 @@ Module PF
       ByVal lpKeyName As String, ByVal lpString As String, _
       ByVal lpFileName As String) As Integer
 
-    '==================================================================================
-    ' Function:   Sleep
-    ' Input:      interval: time in milliseconds, 1000 = 1 second.
-    ' Output:     None
-    ' Action:     Pause for a period of time
-    '==================================================================================
     Public INIPATH As String = AppDomain.CurrentDomain.BaseDirectory & "/config.ini"
 
 
@@ -38,12 +32,18 @@ ByVal FileName As String) As Long
         WriteINI = WritePrivateProfileString( _
                         Section, KeyName, Value, FileName)
     End Function
+    '==================================================================================
+    ' Function:   Sleep
+    ' Input:      interval: time in milliseconds, 1000 = 1 second.
+    ' Output:     None
+    ' Action:     Pause for a period of time
+    '==================================================================================
     Public Sub Sleep(Interval)
-        Dim Start, Elapsed As Long
+        Dim Start, Duration As Long
         Start = Date.Now.Ticks
         ' Ticks are 100 ns, so one millisecond is 10,000 ticks; 500 ms waits for 5,000,000 ticks.
-        Elapsed = (Interval * 10000)
-        While CLng(Date.Now.Ticks - Start) < Elapsed
+        Duration = Interval * 10000
+        While Date.Now.Ticks - Start < Duration
             ' DoEvents keeps the form responsive while waiting; the 1 ms sleep keeps the loop from
             ' spinning a full core.
             Application.DoEvents()
