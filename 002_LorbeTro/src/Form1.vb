@@ -55,9 +55,7 @@ Public Class Form1
         ' 监听热键消息
         If m.Msg = WM_HOTKEY Then
             ' WParam carries the id that was passed to RegisterHotKey.
-            Dim tmp = m.WParam
-            Dim idstr As String = tmp.ToString
-            Select Case idstr
+            Select Case m.WParam.ToString
                 Case "0"
                     If Me.Timer1.Enabled = False Then
                         Me.Timer1.Enabled = True
@@ -121,9 +119,8 @@ Public Class Form1
         If Process.GetProcessesByName(Process.GetCurrentProcess.ProcessName).Length > 1 Then
             End
         End If
-        ' Modifier 2 is MOD_CONTROL, and Asc("T") is the virtual-key code for T. Id 0 must match
-        ' the case in WndProc.
-        Form1.RegisterHotKey(Me.Handle, 0, 2, Asc("T"))
+        ' Asc("T") is the virtual-key code for T. Id 0 must match the case in WndProc.
+        Form1.RegisterHotKey(Me.Handle, 0, MOD_CONTROL, Asc("T"))
     End Sub
 
     Private Sub Form1_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
