@@ -9,7 +9,6 @@ Module Module1
         SetProcessDPIAware()
         Application.EnableVisualStyles()
         Application.SetCompatibleTextRenderingDefault(False)
-        Dim fm As New Form1()
-        Application.Run(fm)
+        Application.Run(New Form1())
     End Sub
 End Module
